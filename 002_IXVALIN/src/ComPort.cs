@@ -25,6 +25,14 @@ namespace IXVALIN
 
         public static bool IsAvailable { get { return GetPortNames().Length > 0; } }
 
+        // Mono's SerialPort does not implement DiscardNull and throws NotImplementedException when
+        // it is set; the value is handed on where the runtime implements it.
+        public new bool DiscardNull
+        {
+            get { return base.DiscardNull; }
+            set { try { base.DiscardNull = value; } catch (NotImplementedException) { } }
+        }
+
         public ComPort() { }
         public ComPort(string portName) : base(portName) { }
         public ComPort(string portName, int baudRate) : base(portName, baudRate) { }
@@ -48,8 +56,8 @@ namespace IXVALIN
         // Useful if the amount of bytes to read is unknown.
         public int ReadAllBytes()
         {
-            // The shared one-byte _temp is never large enough, so the call always reads into a new
-            // array and only the count comes back.
+            // The shared one-byte _temp is too short whenever more than one byte is pending; the call
+            // then reads into a new array, and only the count comes back.
             return ReadAllBytes(_temp);
         }
 
@@ -61,10 +69,9 @@ namespace IXVALIN
             try
             {
                 if (BytesToRead <= 0) { return 0; }
-                // The buffer is reallocated unless its length is exactly twice BytesToRead, so a
-                // caller's array that is larger is replaced too; the caller's array is filled only
-                // when its length already matches.
-                if (buffer == null || buffer.Length != (BytesToRead * 2))
+                // A caller's array that holds all the pending bytes is filled; a null or shorter one
+                // is replaced with a new array twice their count, which the caller does not see.
+                if (buffer == null || buffer.Length < BytesToRead)
                 { buffer = new byte[BytesToRead * 2]; }
             }
             catch (Exception)
