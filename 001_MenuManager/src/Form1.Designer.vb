@@ -66,6 +66,7 @@ Partial Class Form1
         '
         'StatusLabel1
         '
+        Me.StatusLabel1.AutoSize = False
         Me.StatusLabel1.Name = "StatusLabel1"
         Me.StatusLabel1.Size = New System.Drawing.Size(372, 17)
         Me.StatusLabel1.Spring = True
@@ -140,7 +141,7 @@ Partial Class Form1
         '
         Me.cmbPortSpeed.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbPortSpeed.FormattingEnabled = True
-        Me.cmbPortSpeed.Items.AddRange(New Object() {"4800", "9600", "19200", "38400", "57600", "115000"})
+        Me.cmbPortSpeed.Items.AddRange(New Object() {"4800", "9600", "19200", "38400", "57600", "115200"})
         Me.cmbPortSpeed.Location = New System.Drawing.Point(84, 66)
         Me.cmbPortSpeed.Name = "cmbPortSpeed"
         Me.cmbPortSpeed.Size = New System.Drawing.Size(121, 21)
@@ -236,6 +237,7 @@ Partial Class Form1
         '
         'AutoUpdateWorker
         '
+        Me.AutoUpdateWorker.WorkerSupportsCancellation = True
         '
         'chkHandshake
         '

@@ -730,7 +730,7 @@ Public Class Form1
             Dim TEMP1 As String
             Select Case True 'Determines radio class
                 Case Radio.Contains("FT")
-                    Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                    Do While line IsNot Nothing AndAlso isRunning = True
                         If line.Contains("Memory") Then Exit Do
                         files = line.Split(",")
                         Port.Send(files(1))
@@ -739,7 +739,7 @@ Public Class Form1
                         StatusLabel1.Text = "Writing : " & files(0) & " Data : " & files(1)
 
                     Loop
-                    Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                    Do While line IsNot Nothing AndAlso isRunning = True
                         files = line.Split(",")
                         files(1) = files(1).Replace("MR", "MW")
                         If Not files(1).Contains("?") Then
@@ -757,7 +757,7 @@ Public Class Form1
                             TEMP1 = Port.SendAndReadTo("MF;", ";")
                             Port.Send("MF0;")
                             Thread.Sleep(100)
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 If line.Contains("Menu A") = False Then Exit Do
                                 files = line.Split(",")
                                 Port.Send(files(1))
@@ -767,7 +767,7 @@ Public Class Form1
                             Loop
                             Port.Send("MF1;")
                             Thread.Sleep(100)
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 If line.Contains("Menu B") = False Then Exit Do
                                 files = line.Split(",")
                                 Port.Send(files(1))
@@ -777,7 +777,7 @@ Public Class Form1
                             Loop
                             Port.Send(TEMP1 & ";")
                             Thread.Sleep(100)
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 files = line.Split(",")
                                 files(1) = files(1).Replace("MR", "MW")
                                 If Not files(1).Contains("?") Then
@@ -790,7 +790,7 @@ Public Class Form1
                                 line = FILE_NAME.ReadLine
                             Loop
                         Case Radio.Contains("570"), Radio.Contains("870")
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 If line.Contains("Memory") Then Exit Do
                                 files = line.Split(",")
                                 Port.Send(files(1))
@@ -798,7 +798,7 @@ Public Class Form1
                                 line = FILE_NAME.ReadLine
                                 StatusLabel1.Text = "Writing Menu : " & files(0) & " Data : " & files(1)
                             Loop
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 files = line.Split(",")
                                 files(1) = files(1).Replace("MR", "MW")
                                 If Not files(1).Contains("?") Then
@@ -815,7 +815,7 @@ Public Class Form1
                             TEMP = Port.SendAndReadTo("MF;", ";")
                             Port.Send("MF0;")
                             Thread.Sleep(100)
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 If line.Contains("Menu A") = False Then Exit Do
                                 files = line.Split(",")
                                 Port.Send(files(1))
@@ -825,7 +825,7 @@ Public Class Form1
                             Loop
                             Port.Send("MF1;")
                             Thread.Sleep(100)
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 If line.Contains("Menu B") = False Then Exit Do
                                 files = line.Split(",")
                                 Port.Send(files(1))
@@ -834,7 +834,7 @@ Public Class Form1
                                 StatusLabel1.Text = "Writing Menu : " & files(0) & " Data : " & files(1)
                             Loop
                             Port.Send(TEMP & ";")
-                            Do While FILE_NAME.Peek <> -1 AndAlso isRunning = True
+                            Do While line IsNot Nothing AndAlso isRunning = True
                                 files = line.Split(",")
                                 files(1) = files(1).Replace("MR", "MW")
                                 If Not files(1).Contains("?") Then
@@ -915,7 +915,7 @@ Public Class Form1
                 End Try
                 SavePath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Downloads\" & "SetupRenriRexMenuManagerV" & lines(0).Trim & ".exe"
                 Try
-                    My.Computer.Network.DownloadFile(lines(1), SavePath, "", "", True, 10, True)
+                    My.Computer.Network.DownloadFile(lines(1), SavePath, "", "", True, 10000, True)
                 Catch ex As Exception
                     MsgBox("Network Error : " & ex.Message, MsgBoxStyle.Information, Application.ProductName)
                     Exit Sub
@@ -987,7 +987,7 @@ Public Class Form1
                     End Try
                     SavePath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Downloads\" & "SetupRenriRexMenuManagerV" & lines(0).Trim & ".exe"
                     Try
-                        My.Computer.Network.DownloadFile(lines(1), SavePath, "", "", True, 10, True)
+                        My.Computer.Network.DownloadFile(lines(1), SavePath, "", "", True, 10000, True)
                     Catch ex As Exception
                         MsgBox("Network Error : " & ex.Message, MsgBoxStyle.Information, Application.ProductName)
                         Exit Sub
