@@ -32,11 +32,18 @@ Friend Module Harness
         Return Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(Path.GetRandomFileName) & extension)
     End Function
 
+    ' Runs xdotool, the user's keyboard and mouse, for at most 30 s; True when it found and did all.
+    Friend Function Xdotool(ByVal arguments As String) As Boolean
+        Dim xdo As Process = Process.Start("xdotool", arguments)
+        If Not xdo.WaitForExit(30000) Then xdo.Kill()
+        Return xdo.HasExited AndAlso xdo.ExitCode = 0
+    End Function
+
     ' A user answers a file dialog: types the full path into its file-name box and presses Enter.
     Friend Sub AnswerFileDialog(ByVal fileName As String)
-        Process.Start("xdotool", "search --sync --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 200 200 type --delay 20 """ & fileName & """").WaitForExit()
+        Xdotool("search --sync --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 200 200 type --delay 20 """ & fileName & """")
         Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Controls.OfType(Of ComboBox).Any(Function(c) c.Text = fileName))), "The file name did not arrive")
-        Process.Start("xdotool", "key Return").WaitForExit()
+        Xdotool("key Return")
     End Sub
 
 End Module

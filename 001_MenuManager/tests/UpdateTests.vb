@@ -29,12 +29,6 @@ Public Class UpdateTests
         Return Path.Combine(Home, "Downloads", "SetupRenriRexMenuManagerV" & version & ".exe")
     End Function
 
-    Private Function Xdotool(ByVal arguments As String) As Boolean
-        Dim xdo As Process = Process.Start("xdotool", arguments)
-        If Not xdo.WaitForExit(30000) Then xdo.Kill()
-        Return xdo.HasExited AndAlso xdo.ExitCode = 0
-    End Function
-
     Private Sub StartProgram()
         Assert.True(WaitFor(Function()
                                 Try
