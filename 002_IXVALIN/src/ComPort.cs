@@ -89,12 +89,12 @@ namespace IXVALIN
             {
                 try
                 {
-                    if (BytesToRead <= 0) { _doReadAllBytes = false; continue; }
+                    if (BytesToRead <= 0 || _readAllBytesReadPos >= buffer.Length) { _doReadAllBytes = false; continue; }
 
 
                     // ReadByte blocks until a byte arrives or ReadTimeout expires; the loop checks
                     // BytesToRead first so that it stops once the pending bytes run out and does
-                    // not wait for more.
+                    // not wait for more, or once the buffer is full, leaving later bytes pending.
                     _readAllBytesReadByte = ReadByte();
 
                     // ReadByte returns -1 at end of stream; the position is still advanced, so the
@@ -139,10 +139,10 @@ namespace IXVALIN
         public int ReadTo(byte[] buffer, byte readToByte, int maxBytesToRead, int timeoutMillisecs)
         {
             #region Ensure Buffer Exists
-            // As in ReadAllBytes, a buffer that is null or too short is replaced with a new local
-            // array, and the caller's array does not receive the data.
+            // A null buffer is replaced with a new local array; a shorter one caps the read at
+            // its length.
             if (buffer == null || buffer.Length < maxBytesToRead)
-            { buffer = new byte[maxBytesToRead]; }
+            { if (buffer != null) maxBytesToRead = buffer.Length; else buffer = new byte[maxBytesToRead]; }
             #endregion
 
             #region Read
@@ -161,7 +161,7 @@ namespace IXVALIN
 
                 try
                 {
-                    _readToByte = ReadByte();
+                    _readToByte = BytesToRead > 0 ? ReadByte() : -1;
 
                     if (_readToByte > -1 && _readToByte < 256)
                     {
@@ -169,11 +169,11 @@ namespace IXVALIN
                         // between bytes, not the total read time.
                         _readToWaitCount = 0;
 
-                        // The terminating byte is counted in the return value but is not stored in
-                        // the buffer, so the count is one more than the number of stored bytes.
+                        // The terminating byte is stored and counted in the return value.
                         if ((byte)_readToByte == readToByte)
                         {
                             // The terminating byte is counted too.
+                            buffer[_readToBytesRead] = (byte)_readToByte;
                             _readToBytesRead++;
                             _readToDoRead = false; continue;
                         }
@@ -184,7 +184,7 @@ namespace IXVALIN
                     }
                     else
                     {
-                        // The wait counter only advances on an out-of-range read, 10 ms per step.
+                        // The wait counter advances while no byte is pending, 10 ms per step.
                         // With the default of 1000 ms the loop gives up after 101 sleeps, about
                         // 1010 ms. Any timeout below 10 ms stops at the first empty read.
                         if (_readToWaitCount > timeoutMillisecs / 10 || timeoutMillisecs < 10)
@@ -202,8 +202,8 @@ namespace IXVALIN
                 #region CATCH ALL 'quitting' bug
                 catch (Exception)
                 {
-                    // Any exception, including a ReadTimeout from ReadByte or a closed port, ends
-                    // the read and returns the count gathered so far.
+                    // Any exception, such as a closed port, ends the read and returns the count
+                    // gathered so far.
                     _readToDoRead = false; continue;
                 }
                 #endregion
@@ -226,7 +226,7 @@ namespace IXVALIN
         {
             #region Ensure Buffer Exists
             if (buffer == null || buffer.Length < maxBytesToRead)
-            { buffer = new byte[maxBytesToRead]; }
+            { if (buffer != null) maxBytesToRead = buffer.Length; else buffer = new byte[maxBytesToRead]; }
             #endregion
 
             #region Read
@@ -253,7 +253,7 @@ namespace IXVALIN
                     #endregion
 
 
-                    _readToByte = ReadByte();
+                    _readToByte = BytesToRead > 0 ? ReadByte() : -1;
 
                     if (_readToByte > -1 && _readToByte < 256)
                     {

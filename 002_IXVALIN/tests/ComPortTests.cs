@@ -68,10 +68,24 @@ namespace IXVALIN.Tests
                 var buffer = new byte[16];
                 port.Send("ID;");
                 Assert.Equal(6, port.ReadTo(buffer, (byte)';'));
-                Assert.Equal("ID020\0", Encoding.ASCII.GetString(buffer, 0, 6));
+                Assert.Equal("ID020;", Encoding.ASCII.GetString(buffer, 0, 6));
                 port.Send("MF;");
                 Assert.Equal(3, port.ReadTo(buffer, ';'));
                 Assert.Equal("MF0\0", Encoding.ASCII.GetString(buffer, 0, 4));
+            }
+        }
+
+        [Fact]
+        public void ReadToGivesUpAfterItsOwnTimeoutWhenTheReadTimeoutIsInfinite()
+        {
+            using (var port = new ComPort(Radio.PortName, 9600))
+            {
+                port.Open();
+                port.Send("ID;");
+                var buffer = new byte[16];
+                var reads = new Thread(() => { port.ReadTo(buffer, (byte)';', 16, 300); port.ReadTo(buffer, ';', 16, 300); }) { IsBackground = true };
+                reads.Start();
+                Assert.True(reads.Join(5000));
             }
         }
 
