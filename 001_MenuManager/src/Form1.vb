@@ -894,7 +894,7 @@ Public Class Form1
             Exit Sub
         End Try
         Dim lines() As String
-        If VersionFile.Length > 0 And VersionFile.Contains(",") And Not VersionFile.StartsWith("<") Then
+        If VersionFile.Length > 0 And VersionFile.Contains(",") And Not VersionFile.StartsWith("<") AndAlso Split(VersionFile, ",")(1).Trim.StartsWith("http://www.romacsoftware.example/", StringComparison.OrdinalIgnoreCase) Then
             lines = Split(VersionFile, ",")
         Else
             MsgBox("Read invalid data from website.", MsgBoxStyle.Exclamation, Application.ProductName)
@@ -970,7 +970,7 @@ Public Class Form1
             Exit Sub
         End Try
         Dim lines() As String
-        If VersionFile.Length > 0 And VersionFile.Contains(",") And Not VersionFile.StartsWith("<") Then
+        If VersionFile.Length > 0 And VersionFile.Contains(",") And Not VersionFile.StartsWith("<") AndAlso Split(VersionFile, ",")(1).Trim.StartsWith("http://www.romacsoftware.example/", StringComparison.OrdinalIgnoreCase) Then
             lines = Split(VersionFile, ",")
             Dim INETVersion As Integer = Convert.ToInt32(lines(0).Replace(".", ""))
             Dim CurrentVersion As Integer = Convert.ToInt32(Application.ProductVersion.Substring(0, 5).Replace(".", ""))
