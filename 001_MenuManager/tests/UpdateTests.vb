@@ -89,6 +89,7 @@ Public Class UpdateTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Program IsNot Nothing AndAlso Not Program.HasExited Then Program.Kill()
         Site.Kill()
+        Site.WaitForExit()
     End Sub
 
 End Class
