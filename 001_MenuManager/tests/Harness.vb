@@ -40,8 +40,12 @@ Friend Module Harness
     End Function
 
     ' A user answers a file dialog: types the full path into its file-name box and presses Enter.
+    ' On a busy machine a focus given as the dialog opens can fail or be missed, and Mono hands keys
+    ' to the main window until the dialog is active: so the focus is given until it is, then the keys.
     Friend Sub AnswerFileDialog(ByVal fileName As String)
-        Xdotool("search --sync --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 200 200 type --delay 20 """ & fileName & """")
+        Dim active As Func(Of Boolean) = Function() Form.ActiveForm IsNot Nothing AndAlso Form.ActiveForm.Controls.OfType(Of ComboBox).Any(Function(c) c.Focused)
+        Assert.True(WaitFor(Function() Xdotool("search --sync --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 200 200") AndAlso WaitFor(active, 2)), "The file dialog did not become active")
+        Xdotool("type --delay 20 """ & fileName & """")
         Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Controls.OfType(Of ComboBox).Any(Function(c) c.Text = fileName))), "The file name did not arrive")
         Xdotool("key Return")
     End Sub
