@@ -56,10 +56,12 @@ Public Class UpdateTests
     End Sub
 
     ' A user presses Enter on the program's message box (its first button), again while it stays.
+    ' The key goes on its own: chained to the box, it could stay down once the box closed at its
+    ' press, and repeat into the next tests.
     Private Sub AnswerMessageBox()
         Assert.True(WaitFor(AddressOf MessageBoxShown), "No message box")
         Assert.True(WaitFor(Function()
-                                Xdotool("search --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 5 5 key Return")
+                                If Xdotool("search --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 5 5") Then Xdotool("key Return")
                                 Return Not WaitFor(AddressOf MessageBoxShown, 1)
                             End Function), "The message box stayed")
     End Sub
