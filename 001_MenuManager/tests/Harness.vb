@@ -41,9 +41,10 @@ Friend Module Harness
 
     ' A user answers a file dialog: types the full path into its file-name box and presses Enter.
     ' On a busy machine a focus given as the dialog opens can fail or be missed, and Mono hands keys
-    ' to the main window until the dialog is active: so the focus is given until it is, then the keys.
+    ' to the main window until the dialog's file-name box has the focus: so the focus is given until
+    ' it has, then the keys. (Not Form.ActiveForm: it calls Xlib from this thread, unlocked.)
     Friend Sub AnswerFileDialog(ByVal fileName As String)
-        Dim active As Func(Of Boolean) = Function() Form.ActiveForm IsNot Nothing AndAlso Form.ActiveForm.Controls.OfType(Of ComboBox).Any(Function(c) c.Focused)
+        Dim active As Func(Of Boolean) = Function() Application.OpenForms.Cast(Of Form).Any(Function(f) TypeOf f IsNot Form1 AndAlso f.Controls.OfType(Of ComboBox).Any(Function(c) c.Focused))
         Assert.True(WaitFor(Function() Xdotool("search --sync --onlyvisible --name ""^" & ProductName & "$"" windowfocus mousemove --window %1 200 200") AndAlso WaitFor(active, 2)), "The file dialog did not become active")
         Xdotool("type --delay 20 """ & fileName & """")
         Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Controls.OfType(Of ComboBox).Any(Function(c) c.Text = fileName))), "The file name did not arrive")
